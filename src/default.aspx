@@ -59,7 +59,7 @@
             <asp:RadioButtonList ID="PrefixAppend" runat="server" RepeatLayout="Flow" RepeatDirection="Horizontal">
                 <asp:ListItem Value="Prefix" /><asp:ListItem Value="Append" />
             </asp:RadioButtonList>
-            Separate words with:
+            <br />Separate words with:
             <asp:RadioButtonList ID="SeparateWords" runat="server" RepeatLayout="Flow" RepeatDirection="Horizontal">
                 <asp:ListItem Value="-" /><asp:ListItem Value="_" /><asp:ListItem Value="." /><asp:ListItem Value="+" />
             </asp:RadioButtonList>
