@@ -10,7 +10,7 @@ Public Class signin
 
         Dim DT As DataTable = Passwordstate.Common.Query("SELECT UserID, DefaultPasswordGenerator, PreventPersonalGenerator, " & _
             "PreventGeneratorChange, BadPasswordStrengthIndicator, UseRegExMatchingBadPasswords, PassiveNode " & _
-            "FROM UserAccounts WHERE UserID = @UserID", "@UserID", ConfigurationManager.AppSettings("SignInAccount"))
+            "FROM UserAccounts WHERE UserID = @UserID", New SqlParameter("@UserID", ConfigurationManager.AppSettings("SignInAccount")))
 
         For Each DC As DataColumn In DT.Columns
             Session(DC.ColumnName) = DT.Rows(0)(DC)

@@ -27,14 +27,14 @@ Namespace Passwordstate
         End Function
 
         ''' <summary>
-        ''' Runs SQL with one parameter on the site's connection string and returns the rows.
+        ''' Runs SQL with its parameters on the site's connection string and returns the rows.
         ''' </summary>
-        Friend Shared Function Query(ByVal StrSQL As String, ByVal Name As String, ByVal Value As Object) As DataTable
+        Friend Shared Function Query(ByVal StrSQL As String, ByVal ParamArray Parameters() As SqlParameter) As DataTable
 
             Using SQLConnection As New SqlConnection(ConfigurationManager.ConnectionStrings("PasswordstateConnectionString").ConnectionString)
                 SQLConnection.Open()
                 Dim SQLCmd As New SqlCommand(StrSQL, SQLConnection)
-                SQLCmd.Parameters.AddWithValue(Name, Value)
+                SQLCmd.Parameters.AddRange(Parameters)
                 Dim DT As New DataTable
                 DT.Load(SQLCmd.ExecuteReader)
                 Return DT

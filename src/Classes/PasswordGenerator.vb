@@ -18,7 +18,7 @@ Namespace Passwordstate
 
             Return Common.Query("SELECT PasswordGeneratorID, GeneratorName, GeneratorDescription FROM PasswordGenerators " & _
                                 "WHERE UserID IS NULL AND GeneratorName LIKE @GeneratorName ORDER BY PasswordGeneratorID", _
-                                "@GeneratorName", "%" & Fields(0) & "%")
+                                New SqlParameter("@GeneratorName", "%" & Fields(0) & "%"))
 
         End Function
 
@@ -29,10 +29,10 @@ Namespace Passwordstate
 
             If PasswordGeneratorID = 0 Then
                 Return Common.Query("SELECT " & OptionColumns & " FROM PasswordGenerators WHERE UserID = @UserID", _
-                                    "@UserID", HttpContext.Current.Session("UserID"))
+                                    New SqlParameter("@UserID", HttpContext.Current.Session("UserID")))
             End If
             Return Common.Query("SELECT " & OptionColumns & " FROM PasswordGenerators WHERE UserID IS NULL AND PasswordGeneratorID = @PasswordGeneratorID", _
-                                "@PasswordGeneratorID", PasswordGeneratorID)
+                                New SqlParameter("@PasswordGeneratorID", PasswordGeneratorID))
 
         End Function
 
@@ -52,16 +52,9 @@ Namespace Passwordstate
                 NumberOfWords, MaximumWordLength, PrefixAppendWords, SeparateWordsWith, ExcludeChars, GeneratePattern, Pattern}
             Dim Columns() As String = OptionColumns.Split(","c).Select(Function(C) C.Trim).ToArray
 
-            Using SQLConnection As New SqlConnection(ConfigurationManager.ConnectionStrings("PasswordstateConnectionString").ConnectionString)
-                SQLConnection.Open()
-                Dim SQLCmd As New SqlCommand("UPDATE PasswordGenerators SET " & String.Join(", ", Columns.Select(Function(C) C & " = @" & C)) & _
-                                             " WHERE UserID = @UserID", SQLConnection)
-                For i As Integer = 0 To Columns.Length - 1
-                    SQLCmd.Parameters.AddWithValue("@" & Columns(i), Values(i))
-                Next
-                SQLCmd.Parameters.AddWithValue("@UserID", HttpContext.Current.Session("UserID"))
-                SQLCmd.ExecuteNonQuery()
-            End Using
+            Common.Query("UPDATE PasswordGenerators SET " & String.Join(", ", Columns.Select(Function(C) C & " = @" & C)) & " WHERE UserID = @UserID", _
+                         Columns.Select(Function(C, i) New SqlParameter("@" & C, Values(i))) _
+                                .Concat({New SqlParameter("@UserID", HttpContext.Current.Session("UserID"))}).ToArray)
 
         End Sub
 
