@@ -31,10 +31,10 @@ Module Server
                             Send(Stream, New Byte() {0, 0, 11, 0, 6, 1, 0, 17, 0, 1, &HFF, 16, 0, 0, 0, 0, 0, 2})
                         Case &H10 ' login
                             Dim M As New MemoryStream, W As New BinaryWriter(M)
-                            Dim Name As Byte() = Encoding.Unicode.GetBytes("SQL Server stand-in")
+                            Const Name As String = "SQL Server stand-in"
                             W.Write(CByte(&HE3)) : W.Write(CShort(8)) : W.Write(New Byte() {7, 5}) : W.Write(Collation) : W.Write(CByte(0))
-                            W.Write(CByte(&HAD)) : W.Write(CShort(10 + Name.Length))
-                            W.Write(New Byte() {1, &H74, 0, 0, 4, Name.Length \ 2}) : W.Write(Name) : W.Write(New Byte() {16, 0, 0, 0})
+                            W.Write(CByte(&HAD)) : W.Write(CShort(10 + Name.Length * 2))
+                            W.Write(New Byte() {1, &H74, 0, 0, 4}) : WriteText(W, Name) : W.Write(New Byte() {16, 0, 0, 0})
                             Done(W, 0, 0)
                             Send(Stream, M.ToArray())
                         Case &H1 ' batch: SQL text after ALL_HEADERS
