@@ -342,6 +342,8 @@ Public Class passwords_generate_default
         Dim Sep1 As String = ""
         Dim Sep2 As String = ""
         Dim UserFeedback As String = ""
+        ' Duplicates thrown away so far; past 1000 the options can't make enough distinct passwords.
+        Dim Retries As Integer = 0
 
         ' The array gets NoPasswords + 1 slots because the loop fills indexes 1 through N and
         ' leaves index 0 empty. With the default of 15 that is indexes 0 to 15, sixteen slots. The
@@ -349,6 +351,10 @@ Public Class passwords_generate_default
         ' runs.
         ReDim StrPasswords(NoPasswords.Text)
         For i As Integer = 1 To NoPasswords.Text
+            If Retries > 1000 Then
+                UserFeedback = "No more unique passwords could be generated with these settings." & vbCrLf
+                Exit For
+            End If
 
             Sep1 = Passwordstate.RandomPassword.Generate(IncludeAlphaSpecial.Checked, _
                                                          IncludeWordPhrases.Checked, _
@@ -397,7 +403,9 @@ Public Class passwords_generate_default
                         Me.RandomPasswords.Text += Sep1 & vbCrLf
                     Else
                         ' Stepping i back makes Next land on the same index again, so a duplicate
-                        ' is thrown away and regenerated instead of using up a slot.
+                        ' is thrown away and regenerated instead of using up a slot, until
+                        ' Retries runs out.
+                        Retries = Retries + 1
                         i = i - 1
                     End If
                 End If
@@ -407,6 +415,7 @@ Public Class passwords_generate_default
                     If SpellAsWell Then Sep1 = Sep1 & "   " & Passwordstate.Password.SpeltOutPassword(Sep1)
                     Me.RandomPasswords.Text += Sep1 & vbCrLf
                 Else
+                    Retries = Retries + 1
                     i = i - 1
                 End If
             End If

@@ -48,6 +48,8 @@ Public Class SiteTests
         Dim Passwords() As String = Browser.Passwords()
         Assert.Equal(20, Passwords.Distinct.Count)
         Assert.All(Passwords, Sub(P) Assert.Matches("^[a-kmnp-zA-HJ-NP-Z2-9]{5,6}$", P))
+        Browser.PostBack("GenerateButton", "LowerCaseChars", Nothing, "UpperCaseChars", Nothing, "MinLength", "1", "MaxLength", "1")
+        Assert.Equal({"2", "3", "4", "5", "6", "7", "8", "9", "No more unique passwords could be generated with these settings."}, Browser.Passwords().OrderBy(Function(P) P))
     End Sub
 
     <Fact>
