@@ -326,9 +326,7 @@ Public Class passwords_generate_default
 
         Dim BadPasswordReturned As String
         Dim StrPasswords() As String
-        Dim PasswordCount As Integer = 0
         Dim Message As String = ""
-        Dim BadPasswordMsg As String = ""
         Dim BadPasswordList As String = ""
 
         RandomPasswords.Text = ""
@@ -339,8 +337,7 @@ Public Class passwords_generate_default
             ReturnBadPasswordsArray()
         End If
 
-        Dim Sep1 As String = ""
-        Dim Sep2 As String = ""
+        Dim GeneratedPassword As String = ""
         Dim UserFeedback As String = ""
         ' Duplicates thrown away so far; past 1000 the options can't make enough distinct passwords.
         Dim Retries As Integer = 0
@@ -356,7 +353,7 @@ Public Class passwords_generate_default
                 Exit For
             End If
 
-            Sep1 = Passwordstate.RandomPassword.Generate(IncludeAlphaSpecial.Checked, _
+            GeneratedPassword = Passwordstate.RandomPassword.Generate(IncludeAlphaSpecial.Checked, _
                                                          IncludeWordPhrases.Checked, _
                                                          MinLength.Text, _
                                                          MaxLength.Text, _
@@ -381,12 +378,12 @@ Public Class passwords_generate_default
 
             If Session("BadPasswordStrengthIndicator") <> "5" Then
 
-                BadPasswordReturned = CheckForBadPasswords(Sep1)
+                BadPasswordReturned = CheckForBadPasswords(GeneratedPassword)
                 If BadPasswordReturned <> "" Then
                     Message = "Bad Password match against '" & BadPasswordReturned & "' as set by your Security Administrators"
                     ' Each banned candidate becomes one line, e.g. "abc123 ---- Bad Password match
                     ' against 'abc' as set by your Security Administrators".
-                    Sep2 = Sep2 & Sep1 & " ---- " & Message & vbCrLf
+                    BadPasswordList = BadPasswordList & GeneratedPassword & " ---- " & Message & vbCrLf
                     ' A banned candidate does use up its slot, unlike a duplicate. With 15
                     ' requested and 2 banned, only 13 passwords are listed above the banned
                     ' report.
@@ -395,12 +392,12 @@ Public Class passwords_generate_default
                     ' The bare password is stored before any spelling is appended, so duplicates
                     ' are judged on the password alone. Only accepted passwords are stored, so a
                     ' banned candidate that comes up twice is reported twice.
-                    If Array.IndexOf(StrPasswords, Sep1) = -1 Then
-                        StrPasswords(i) = Sep1
-                        ' From here Sep1 holds the spelled line for display only; the stored copy
-                        ' above stays bare.
-                        If SpellAsWell Then Sep1 = Sep1 & "   " & Passwordstate.Password.SpeltOutPassword(Sep1)
-                        Me.RandomPasswords.Text += Sep1 & vbCrLf
+                    If Array.IndexOf(StrPasswords, GeneratedPassword) = -1 Then
+                        StrPasswords(i) = GeneratedPassword
+                        ' From here GeneratedPassword holds the spelled line for display only; the
+                        ' stored copy above stays bare.
+                        If SpellAsWell Then GeneratedPassword = GeneratedPassword & "   " & Passwordstate.Password.SpeltOutPassword(GeneratedPassword)
+                        Me.RandomPasswords.Text += GeneratedPassword & vbCrLf
                     Else
                         ' Stepping i back makes Next land on the same index again, so a duplicate
                         ' is thrown away and regenerated instead of using up a slot, until
@@ -410,10 +407,10 @@ Public Class passwords_generate_default
                     End If
                 End If
             Else
-                If Array.IndexOf(StrPasswords, Sep1) = -1 Then
-                    StrPasswords(i) = Sep1
-                    If SpellAsWell Then Sep1 = Sep1 & "   " & Passwordstate.Password.SpeltOutPassword(Sep1)
-                    Me.RandomPasswords.Text += Sep1 & vbCrLf
+                If Array.IndexOf(StrPasswords, GeneratedPassword) = -1 Then
+                    StrPasswords(i) = GeneratedPassword
+                    If SpellAsWell Then GeneratedPassword = GeneratedPassword & "   " & Passwordstate.Password.SpeltOutPassword(GeneratedPassword)
+                    Me.RandomPasswords.Text += GeneratedPassword & vbCrLf
                 Else
                     Retries = Retries + 1
                     i = i - 1
@@ -428,11 +425,11 @@ Public Class passwords_generate_default
 
         ' Banned candidates are reported after all accepted passwords, separated from them by a
         ' blank line.
-        If Sep2 <> "" Then
+        If BadPasswordList <> "" Then
             If UserFeedback <> "" Then
-                Me.RandomPasswords.Text += Sep2
+                Me.RandomPasswords.Text += BadPasswordList
             Else
-                Me.RandomPasswords.Text += vbCrLf & Sep2
+                Me.RandomPasswords.Text += vbCrLf & BadPasswordList
             End If
         End If
 
