@@ -113,7 +113,6 @@ Public Class passwords_generate_default
     Sub QueryPasswordGenerators()
 
         Dim DT As New DataTable
-        Dim Counter As Integer = 0
 
         Dim Fields(0) As String
         Fields(0) = ""
@@ -154,8 +153,6 @@ Public Class passwords_generate_default
                     PasswordGeneratorItemToAdd.ToolTip = "Your Passwordstate Security Administrator(s) have disabled the use of this Password Generator Policy"
                 End If
 
-                Math.Max(System.Threading.Interlocked.Increment(Counter), (Counter - 1))
-                Counter = Counter + 1
             Next
         End If
 
