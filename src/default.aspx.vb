@@ -136,7 +136,7 @@ Public Class passwords_generate_default
         End If
 
         If DT.Rows.Count = 0 Then
-            Session("FunctionCall") = "Page = " & Page.Request.Url.AbsolutePath & ", Method = " & System.Reflection.MethodBase.GetCurrentMethod().Name.ToString
+            Session("FunctionCall") = "Page = " & Page.Request.Url.AbsolutePath & ", Method = " & System.Reflection.MethodBase.GetCurrentMethod().Name
             ' Passing False lets the rest of the method keep running, so the selection below is
             ' still set and Page_Load still calls PopulateFields after the redirect is queued.
             Response.Redirect("/error/recordnotfound.aspx", False)
@@ -169,7 +169,7 @@ Public Class passwords_generate_default
         DT = Passwordstate.PasswordGenerator.QueryPasswordGeneratorOptions(PasswordGeneratorID)
 
         If DT.Rows.Count = 0 Then
-            Session("FunctionCall") = "Page = " & Page.Request.Url.AbsolutePath & ", Method = " & System.Reflection.MethodBase.GetCurrentMethod().Name.ToString
+            Session("FunctionCall") = "Page = " & Page.Request.Url.AbsolutePath & ", Method = " & System.Reflection.MethodBase.GetCurrentMethod().Name
             ' With False the response is not ended here; the method falls through to Dispose.
             Response.Redirect("/error/recordnotfound.aspx", False)
         Else
@@ -181,15 +181,15 @@ Public Class passwords_generate_default
                 IncludeAlphaSpecial.Checked = DR("PG_IncludeAlphaSpecial")
                 MinLength.Text = DR("PG_MinLength").ToString
                 MaxLength.Text = DR("PG_MaxLength").ToString
-                LowerCaseChars.Checked = DR("PG_LowerCaseChars").ToString
-                UpperCaseChars.Checked = DR("PG_UpperCaseChars").ToString
-                NumberChars.Checked = DR("PG_NumericChars").ToString
-                IncludeHigherAlphaRatio.Checked = DR("PG_HigherAlphaRatio").ToString
-                IncludeAmbiguousChars.Checked = DR("PG_AmbiguousChars").ToString
+                LowerCaseChars.Checked = DR("PG_LowerCaseChars")
+                UpperCaseChars.Checked = DR("PG_UpperCaseChars")
+                NumberChars.Checked = DR("PG_NumericChars")
+                IncludeHigherAlphaRatio.Checked = DR("PG_HigherAlphaRatio")
+                IncludeAmbiguousChars.Checked = DR("PG_AmbiguousChars")
                 PG_ExcludeChars.Text = DR("PG_ExcludeChars")
-                IncludeSpecialChars.Checked = DR("PG_SpecialChars").ToString
+                IncludeSpecialChars.Checked = DR("PG_SpecialChars")
                 SpecialChars.Text = DR("PG_SpecialCharsText").ToString
-                IncludeBrackets.Checked = DR("PG_BracketChars").ToString
+                IncludeBrackets.Checked = DR("PG_BracketChars")
                 BracketChars.Text = DR("PG_BracketCharsText").ToString
 
                 GeneratePattern.Checked = DR("PG_GeneratePattern")
