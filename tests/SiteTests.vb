@@ -1,4 +1,4 @@
-''' <summary>The page's jobs, through the site as a browser uses it.</summary>
+''' <summary>What the page does, through the site as a browser uses it.</summary>
 <Collection("Site")>
 Public Class SiteTests
 

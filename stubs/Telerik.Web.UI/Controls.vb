@@ -74,9 +74,9 @@ Namespace Telerik.Web.UI
 
         Protected Overrides Sub LoadViewState(state As Object)
             MyBase.LoadViewState(state)
-            Dim a As String() = ViewState("i")
-            For n As Integer = 0 To a.Length - 1 Step 4
-                Items.Add(New RadComboBoxItem(a(n), a(n + 1)) With {.ToolTip = a(n + 2), .Enabled = a(n + 3)})
+            Dim Saved As String() = ViewState("i")
+            For n As Integer = 0 To Saved.Length - 1 Step 4
+                Items.Add(New RadComboBoxItem(Saved(n), Saved(n + 1)) With {.ToolTip = Saved(n + 2), .Enabled = Saved(n + 3)})
             Next
         End Sub
 
